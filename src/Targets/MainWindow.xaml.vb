@@ -235,6 +235,7 @@ Partial Public Class MainWindow
         FinalTotal = 0
         ActualTotalPoints = 0
         ChampGrid.Visibility = Windows.Visibility.Hidden
+        MagCapacity = 10
         Level = 1
         LevelTxtBlock.Text = "1"
         StartNewLevel()
@@ -250,12 +251,11 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub SecondsTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        ' The text shows 40 down to 0 over 41 ticks, and the 42nd tick ends the level. That makes
-        ' a level last about 42 seconds, not 40.
-        If seconds > -1 Then
-            SecTextBlck.Text = seconds.ToString
-            seconds -= 1
-        Else
+        ' The text counts 40 down to 0, one number a second, and the tick that shows 0 ends the
+        ' level 40 seconds after its start.
+        seconds -= 1
+        SecTextBlck.Text = seconds.ToString
+        If seconds = 0 Then
             TargetsTimer.Stop()
             Me.SecondsTimer.Stop()
             CheckPoints()

@@ -5,7 +5,7 @@ Namespace Targets
 Partial Public Class Target
 
     ''' <summary>
-    ''' Score of the latest ring hit, 7 (green) to 10 (red); stays 0 until a ring is hit.
+    ''' Score of the latest hit, 7 (green) to 10 (red), or 0 for the board outside the rings.
     ''' </summary>
     Public Points As Integer
 
@@ -25,10 +25,11 @@ Partial Public Class Target
     End Sub
 
     ''' <summary>
-    ''' Leaves Points unchanged, so it keeps the last ring's score.
+    ''' A hit on the board outside the rings scores nothing.
     ''' </summary>
     Private Sub MainArea_MouseLeftButtonDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles MainArea.MouseLeftButtonDown
         HitTarget(e)
+        Points = 0
     End Sub
 
     Private Sub GreenZone_MouseLeftButtonDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles GreenZone.MouseLeftButtonDown
