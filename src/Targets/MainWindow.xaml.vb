@@ -414,6 +414,8 @@ Partial Public Class MainWindow
         If (Me.RoundsStack.Children.Count > 0) Then
             RoundsStack.Children.Clear()
         End If
+        ' A full magazine is in, so an eject left from the last level does not carry over.
+        IsMagEjected = False
         ammo = CShort(MagCapacity)
         For i As Integer = ammo To 1 Step -1
             Dim NewRnd As New GlockRound
