@@ -11,8 +11,8 @@ namespace targets
     {
         /// <summary>
         /// Each call gives every existing target an idle scenario and marks it when aimed at, then
-        /// drives each guard by distance, alert state and index. A guard that takes a seat ends the
-        /// whole call early.
+        /// drives each guard by distance, alert state and index. A guard that takes a seat ends only
+        /// its own pass.
         /// </summary>
         private void staticscenario(){
             for (int i = 0; i < targetsize; i++)
@@ -57,8 +57,9 @@ namespace targets
                     if (i == 0)
                     {
 
-                        // The scenario is reissued on every call while target 0 is not running.
-                        if (!Function.Call<bool>(Hash.IS_PED_RUNNING, targets[i]))
+                        // The scenario is issued only while target 0 is neither running nor in a
+                        // scenario, so the one it is in is not restarted on every call.
+                        if (!Function.Call<bool>(Hash.IS_PED_RUNNING, targets[i]) && !Function.Call<bool>(Hash.IS_PED_USING_ANY_SCENARIO, targets[i], 2))
                         {
                             Function.Call(Hash.TASK_START_SCENARIO_AT_POSITION, targets[i], scenarios[scchoice[1]], targets[i].Position.X, targets[i].Position.Y, targets[i].Position.Z, targetheading, 0, false, true);
 
@@ -121,17 +122,18 @@ namespace targets
 
                             }
 
-                            // Target 1 uses scchoice[2] at its current heading.
+                            // Target 1 uses scchoice[2] at its current heading, and like the
+                            // others takes it only while in no scenario, its lounger's included.
                             if (i == 1)
                             {
-                                if (!Function.Call<bool>(Hash.IS_PED_RUNNING, targets[i]))
+                                if (!Function.Call<bool>(Hash.IS_PED_RUNNING, targets[i]) && !Function.Call<bool>(Hash.IS_PED_USING_ANY_SCENARIO, targets[i], 2))
                                 {
                                     Function.Call(Hash.TASK_START_SCENARIO_AT_POSITION, targets[i], scenarios[scchoice[2]], targets[i].Position.X, targets[i].Position.Y, targets[i].Position.Z, targets[i].Heading, 0, false, false);
                                 }
                             }
                             else if (mission == 5)
                             {
-                                if (!Function.Call<bool>(Hash.IS_PED_RUNNING, targets[i]))
+                                if (!Function.Call<bool>(Hash.IS_PED_RUNNING, targets[i]) && !Function.Call<bool>(Hash.IS_PED_USING_ANY_SCENARIO, targets[i], 2))
                                 {
                                     // rand.Next(1, 3) yields only 1 or 2, so the default case is
                                     // never taken. Both choices face heading 90.
@@ -265,10 +267,10 @@ namespace targets
                                 guards[i].Weapons.Give(WeaponHash.Pistol, 100, true, false);
                             }
                             // randdrill is 1 to 9. A roll of 2 (1 in 9) clears the guard's tasks
-                            // and sets it guarding a nearby point. Then, if the guard stands
+                            // and sets it guarding a nearby point. Otherwise, if the guard stands
                             // still, 7 to 9 sends it toward a target and 3 to 6 toward a patrol
-                            // point, both while aiming at a nearby point; 1 or 2 walks it to a
-                            // patrol point.
+                            // point, both while aiming at a nearby point; 1 walks it to a patrol
+                            // point.
                             int randdrill = rand.Next(1, 10);
 
                             if (randdrill == 2)
@@ -280,8 +282,7 @@ namespace targets
 
 
                             }
-
-                            if (!Function.Call<bool>(Hash.IS_PED_RUNNING, guards[i]) && !guards[i].IsWalking && !guards[i].IsRunning && !guards[i].IsSprinting)
+                            else if (!Function.Call<bool>(Hash.IS_PED_RUNNING, guards[i]) && !guards[i].IsWalking && !guards[i].IsRunning && !guards[i].IsSprinting)
                             {
                                 if (randdrill > 6)
                                 {
@@ -324,27 +325,31 @@ namespace targets
                             {
                                 // rand.Next(1, 7) gives 1 to 6, so with a 1 in 6 chance per call a
                                 // moving guard looks at a random guard, possibly itself, for 4000
-                                // ms.
+                                // ms, if that guard exists.
                                 if (rand.Next(1, 7) == 4)
                                 {
-                                    guards[i].Task.LookAt(guards[rand.Next(0, guardsize)], 4000);
+                                    int lookguard = rand.Next(0, guardsize);
+                                    if (Entity.Exists(guards[lookguard]))
+                                    {
+                                        guards[i].Task.LookAt(guards[lookguard], 4000);
+                                    }
                                 }
                             }
                         }
                         else if (scchoice[0] != 0)
                         {
 
-                            // Once scenariocounter passes 1800, every guard the player cannot see
-                            // has its tasks cleared so it can take a new scenario, and the counter
-                            // restarts at 0. The first idle guard to get here does this for all
-                            // guards.
+                            // Once scenariocounter passes 1800, every existing guard the player
+                            // cannot see has its tasks cleared so it can take a new scenario, and
+                            // the counter restarts at 0. The first idle guard to get here does this
+                            // for all guards.
                             if (scenariocounter > 1800)
                             {
                                 for (int j = 0; j < guardsize; j++)
                                 {
 
 
-                                    if (guards[j].IsOccluded || !guards[j].IsOnScreen)
+                                    if (Entity.Exists(guards[j]) && (guards[j].IsOccluded || !guards[j].IsOnScreen))
                                     {
                                         guards[j].Task.ClearAll();
                                     }
@@ -357,7 +362,7 @@ namespace targets
 
                             if (i == 0)
                             {
-                                if (!Function.Call<bool>(Hash.IS_PED_RUNNING, guards[i]))
+                                if (!Function.Call<bool>(Hash.IS_PED_RUNNING, guards[i]) && !Function.Call<bool>(Hash.IS_PED_USING_ANY_SCENARIO, guards[i], 2))
                                 {
                                     // Guard 0 uses scchoice[0] and faces guardheading1.
                                     Function.Call(Hash.TASK_START_SCENARIO_AT_POSITION, guards[i], scenarios[scchoice[0]], guards[i].Position.X, guards[i].Position.Y, guards[i].Position.Z, guardheading1, 0, false, false);
@@ -365,32 +370,35 @@ namespace targets
                             }
                             else if (i == 1)
                             {
-                                if (!Function.Call<bool>(Hash.IS_PED_RUNNING, guards[i]))
+                                if (!Function.Call<bool>(Hash.IS_PED_RUNNING, guards[i]) && !Function.Call<bool>(Hash.IS_PED_USING_ANY_SCENARIO, guards[i], 2))
                                 {
                                     // rand.Next(3, 5) picks scchoice[3] or scchoice[4], drawn anew
-                                    // each time the scenario is reissued.
+                                    // each time the scenario is issued.
                                     Function.Call(Hash.TASK_START_SCENARIO_AT_POSITION, guards[i], scenarios[scchoice[rand.Next(3, 5)]], guards[i].Position.X, guards[i].Position.Y, guards[i].Position.Z, guardheading2, 0, false, false);
                                 }
                             }
                             else if (i == 2)
                             {
-                                // Guard 2 has no running check, so its scenario is reissued on
-                                // every call.
-                                Function.Call(Hash.TASK_START_SCENARIO_AT_POSITION, guards[i], scenarios[scchoice[rand.Next(3, 5)]], guards[i].Position.X, guards[i].Position.Y, guards[i].Position.Z, guardheading3, 0, false, false);
+                                // Like guard 1, guard 2 takes a new scenario only while it is
+                                // neither running nor in one.
+                                if (!Function.Call<bool>(Hash.IS_PED_RUNNING, guards[i]) && !Function.Call<bool>(Hash.IS_PED_USING_ANY_SCENARIO, guards[i], 2))
+                                {
+                                    Function.Call(Hash.TASK_START_SCENARIO_AT_POSITION, guards[i], scenarios[scchoice[rand.Next(3, 5)]], guards[i].Position.X, guards[i].Position.Y, guards[i].Position.Z, guardheading3, 0, false, false);
+                                }
                             }
 
                             else
                             {
-                                // Guards 3 to 14 first look for a nearby seat and fall back to the
-                                // random scenario table only if none is free.
-                                if (!Function.Call<bool>(Hash.IS_PED_RUNNING, guards[i]))
+                                // Guards 3 to 14 in no scenario first look for a nearby seat and
+                                // fall back to the random scenario table only if none is free.
+                                if (!Function.Call<bool>(Hash.IS_PED_RUNNING, guards[i]) && !Function.Call<bool>(Hash.IS_PED_USING_ANY_SCENARIO, guards[i], 2))
                                 {
                                     for (int j = 0; j < seathash.Length; j++)
                                     {
-                                        // Models are tried in seathash order within 4 units of the
-                                        // guard, so the earliest listed model that is present and
-                                        // free wins.
-                                        if ((bool)Function.Call<bool>(Hash.DOES_OBJECT_OF_TYPE_EXIST_AT_COORDS, seathash[j], guards[i].Position.X, guards[i].Position.Y, guards[i].Position.Z, 4f))
+                                        // Models are tried in seathash order within 3 units of the
+                                        // guard, the radius the lookup below uses, so the earliest
+                                        // listed model that is present and free wins.
+                                        if ((bool)Function.Call<bool>(Hash.DOES_OBJECT_OF_TYPE_EXIST_AT_COORDS, seathash[j], guards[i].Position.X, guards[i].Position.Y, guards[i].Position.Z, 3f))
                                         {
                                             // A seat counts as free when no ped stands within 1
                                             // unit of the closest object of that model (searched
@@ -422,11 +430,10 @@ namespace targets
                                                         float propy = guardprop[i].GetOffsetInWorldCoords(offset).Y;
                                                         float propz = guardprop[i].GetOffsetInWorldCoords(offset).Z;
                                                         Function.Call(Hash.TASK_START_SCENARIO_AT_POSITION, guards[i], scenarios[58], propx, propy, propz, guards[i].Heading, 0, false, false);
-                                                        // This return leaves staticscenario entirely, not
-                                                        // just this guard. Every guard after this one gets
-                                                        // no update on this call, and the same holds for
-                                                        // each return in the seat branches below.
-                                                        return;
+                                                        // This ends only this guard's pass, as does each
+                                                        // goto in the seat branches below, so the guards
+                                                        // after it still get their orders.
+                                                        goto nextguard;
                                                     }
                                                     else if (seathash[j] == 2017293393)
                                                     {
@@ -447,7 +454,7 @@ namespace targets
                                                         float propy = guardprop[i].GetOffsetInWorldCoords(offset).Y;
                                                         float propz = guardprop[i].GetOffsetInWorldCoords(offset).Z;
                                                         Function.Call(Hash.TASK_START_SCENARIO_AT_POSITION, guards[i], scenarios[132], propx, propy, propz, guards[i].Heading, 0, false, false);
-                                                        return;
+                                                        goto nextguard;
                                                     }
                                                     else if (seathash[j] == 525667351)
                                                     {
@@ -474,21 +481,21 @@ namespace targets
                                                         {
                                                             case 0:
                                                                 Function.Call(Hash.TASK_START_SCENARIO_AT_POSITION, guards[i], scenarios[119], propx, propy, propz, guards[i].Heading, 0, false, false);
-                                                                return;
+                                                                goto nextguard;
                                                             case 1:
                                                                 Function.Call(Hash.TASK_START_SCENARIO_AT_POSITION, guards[i], scenarios[120], propx, propy, propz, guards[i].Heading, 0, false, false);
-                                                                return;
+                                                                goto nextguard;
                                                             case 2:
                                                                 Function.Call(Hash.TASK_START_SCENARIO_AT_POSITION, guards[i], scenarios[121], propx, propy, propz, guards[i].Heading, 0, false, false);
-                                                                return;
+                                                                goto nextguard;
                                                             case 3:
                                                                 Function.Call(Hash.TASK_START_SCENARIO_AT_POSITION, guards[i], scenarios[122], propx, propy, propz, guards[i].Heading, 0, false, false);
-                                                                return;
+                                                                goto nextguard;
                                                             case 4:
                                                                 Function.Call(Hash.TASK_START_SCENARIO_AT_POSITION, guards[i], scenarios[123], propx, propy, propz, guards[i].Heading, 0, false, false);
-                                                                return;
+                                                                goto nextguard;
                                                             default:
-                                                                return;
+                                                                goto nextguard;
 
                                                         }
 
@@ -501,10 +508,10 @@ namespace targets
 
                                                 // Reached when a free seat was found but the closest
                                                 // object is gone, or is a model none of the branches
-                                                // above handle. This also ends the whole call
+                                                // above handle. This also ends this guard's pass
                                                 // instead of trying the next seat model or the
                                                 // random table.
-                                                return;
+                                                goto nextguard;
                                             }
                                         }
                                     }
@@ -567,6 +574,7 @@ namespace targets
                         }
                     }
                 }
+            nextguard:;
             }
         }
  }
