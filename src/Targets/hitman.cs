@@ -518,7 +518,7 @@ namespace targets
                                     // When no seat is free, the guard uses the same 13-way random
                                     // table as the targets, and continue moves on to the next
                                     // guard.
-                                    if (!Function.Call<bool>(Hash.IS_PED_USING_ANY_SCENARIO, guards[i], 2) && !guards[i].IsWalking && !guards[i].IsRunning)
+                                    if (!guards[i].IsWalking && !guards[i].IsRunning)
                                     {
                                         int sc = rand.Next(1, 14);
                                         switch (sc)
