@@ -106,7 +106,7 @@ Partial Public Class MainWindow
                 PopInClip.Play()
                 IsMagEjected = False
                 ' The magazine refills to the current level's MagCapacity.
-                ammo = CShort(MagCapacity)
+                ammo = MagCapacity
 
                 For i As Integer = ammo To 1 Step -1
                     Dim NewRnd As New GlockRound
@@ -174,11 +174,11 @@ Partial Public Class MainWindow
         MagCapacity = 19
         ' This adds the level 2 counts to the level 1 totals and must also come before
         ' StartNewLevel. The level 3 counts are added in CheckPoints only when level 3 is passed.
-        FinalSevens = CInt(FinalSevens + SevenPoints)
-        FinalEights = CInt(FinalEights + EightPoints)
-        FinalNines = CInt(FinalNines + NinePoints)
-        FinalTens = CInt(FinalTens + TenPoints)
-        ActualTotalPoints = CInt(ActualTotalPoints + TotalPoints)
+        FinalSevens = FinalSevens + SevenPoints
+        FinalEights = FinalEights + EightPoints
+        FinalNines = FinalNines + NinePoints
+        FinalTens = FinalTens + TenPoints
+        ActualTotalPoints = ActualTotalPoints + TotalPoints
         StartNewLevel()
         ClearTargetDents()
         LevelTxtBlock.Text = "3"
@@ -355,11 +355,11 @@ Partial Public Class MainWindow
 
         'Checking points for Level 3
         If Level = 3 And TotalPoints >= 600 Then
-            FinalSevens = CInt(FinalSevens + SevenPoints)
-            FinalEights = CInt(FinalEights + EightPoints)
-            FinalNines = CInt(FinalNines + NinePoints)
-            FinalTens = CInt(FinalTens + TenPoints)
-            ActualTotalPoints = CInt(ActualTotalPoints + TotalPoints)
+            FinalSevens = FinalSevens + SevenPoints
+            FinalEights = FinalEights + EightPoints
+            FinalNines = FinalNines + NinePoints
+            FinalTens = FinalTens + TenPoints
+            ActualTotalPoints = ActualTotalPoints + TotalPoints
             ' The champion screen shows the totals across all three levels, not only level 3.
             ChampGrid.Visibility = Windows.Visibility.Visible
             TotalScoreTxtBlck.Text = ActualTotalPoints.ToString
@@ -416,7 +416,7 @@ Partial Public Class MainWindow
         End If
         ' A full magazine is in, so an eject left from the last level does not carry over.
         IsMagEjected = False
-        ammo = CShort(MagCapacity)
+        ammo = MagCapacity
         For i As Integer = ammo To 1 Step -1
             Dim NewRnd As New GlockRound
             RoundsStack.Children.Add(NewRnd)
