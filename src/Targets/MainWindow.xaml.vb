@@ -133,7 +133,7 @@ Partial Public Class MainWindow
 #End Region
 
 #Region "Updating the points everytime each target is hit"
-    Private Sub Target_1_MouseLeftButtonDown1(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles Target_1.MouseLeftButtonDown
+    Private Sub Target_1_MouseLeftButtonDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles Target_1.MouseLeftButtonDown
         UpdatePoints(Target_1.Points)
     End Sub
     Private Sub Target_2_MouseLeftButtonDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles Target_2.MouseLeftButtonDown
