@@ -67,7 +67,7 @@ namespace targets
                     }
                     else
                     {
-                        if (!(bool)Function.Call<bool>(Hash.IS_PED_RUNNING, targets[i]))
+                        if (!Function.Call<bool>(Hash.IS_PED_RUNNING, targets[i]))
                         {
                             // The string "null" marks a target without a prop. A target that has
                             // any other prop name and is not already in a scenario is handled only
@@ -398,7 +398,7 @@ namespace targets
                                         // Models are tried in seathash order within 3 units of the
                                         // guard, the radius the lookup below uses, so the earliest
                                         // listed model that is present and free wins.
-                                        if ((bool)Function.Call<bool>(Hash.DOES_OBJECT_OF_TYPE_EXIST_AT_COORDS, seathash[j], guards[i].Position.X, guards[i].Position.Y, guards[i].Position.Z, 3f))
+                                        if (Function.Call<bool>(Hash.DOES_OBJECT_OF_TYPE_EXIST_AT_COORDS, seathash[j], guards[i].Position.X, guards[i].Position.Y, guards[i].Position.Z, 3f))
                                         {
                                             // A seat counts as free when no ped stands within 1
                                             // unit of the closest object of that model (searched
@@ -407,7 +407,7 @@ namespace targets
                                             // model in seathash.
                                             if ((World.GetClosestPed(Function.Call<Prop>(Hash.GET_CLOSEST_OBJECT_OF_TYPE, guards[i].Position.X, guards[i].Position.Y, guards[i].Position.Z, 3f, seathash[j], 0, 0, 1).Position, 1f) == null) || (World.GetClosestPed(Function.Call<Prop>(Hash.GET_CLOSEST_OBJECT_OF_TYPE, guards[i].Position.X, guards[i].Position.Y, guards[i].Position.Z, 3f, seathash[j], 0, 0, 1).Position, 1f) == guards[i]))
                                             {
-                                                guardprop[i] = (Prop)Function.Call<Prop>(Hash.GET_CLOSEST_OBJECT_OF_TYPE, guards[i].Position.X, guards[i].Position.Y, guards[i].Position.Z, 3f, seathash[j], 0, 0, 0);
+                                                guardprop[i] = Function.Call<Prop>(Hash.GET_CLOSEST_OBJECT_OF_TYPE, guards[i].Position.X, guards[i].Position.Y, guards[i].Position.Z, 3f, seathash[j], 0, 0, 0);
                                                 if (Entity.Exists(guardprop[i]))
                                                 {
                                                     Function.Call(Hash.SET_ENTITY_COLLISION, guardprop[i], false, false);
